@@ -276,6 +276,7 @@ Partial Public Class frmMain
 
         With Me._TrackInfo
             .LapsToGo = LapsToGo
+            .TimeToGo = TimeToGo
             .TimeOfDay = TimeOfDay
             .RaceTime = RaceTime
             .Flag = Flag

@@ -173,4 +173,11 @@ Partial Public Class frmMain
     Public Sub New()
         InitializeComponent()
     End Sub
+
+    ''' <summary>
+    ''' Orders the race field by race position, so drivers without a position (1000) come last.
+    ''' </summary>
+    Private Function CompareDrivers(ByVal d1 As clsDriver, ByVal d2 As clsDriver) As Integer
+        Return d1.GetPosition.CompareTo(d2.GetPosition)
+    End Function
 End Class

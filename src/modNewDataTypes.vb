@@ -44,6 +44,14 @@ Public Class clsDriver
         End With
         Return tmpP
     End Function
+    ''' <summary>
+    ''' The race position used to order drivers; 1000 means no position, so such drivers sort last.
+    ''' A Function rather than a Property, so serialization and the property-by-property change
+    ''' tests leave it out.
+    ''' </summary>
+    Public Function GetPosition() As Integer
+        Return iCurrentRacePosition
+    End Function
     Private _DSel As Boolean
     ''' <summary>
     ''' Fields start as "" rather than Nothing, so a fresh record reads back empty strings. The Trim

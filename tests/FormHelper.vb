@@ -21,6 +21,37 @@ Friend Module FormHelper
         Return f
     End Function
 
+    ''' <summary>
+    ''' Runs Form1_Load as the program does (answering the location prompt and the licence error),
+    ''' then what frmMain_SetUI runs behind a passing licence check.
+    ''' </summary>
+    Friend Sub LoadBehindLicence(ByVal f As frmMain)
+        OnNextDialog(Sub(oInputBox)
+                         OnNextDialog(Sub(oMessage) Answer(oMessage))
+                         Answer(oInputBox, "Track One")
+                     End Sub)
+        Handler(f, "Form1_Load")
+        CallPrivate(f, "MatchUIToSettings")
+        CallPrivate(f, "LoadVizRT_Hosts")
+        CallPrivate(f, "StartTimers")
+        For Each oWorker As ComponentModel.BackgroundWorker In {f.bgw_Xmit_TCP, f.bgw_XMitLog, f.bgw_RMonitorLog, f.bgw_TelemetryLog}
+            oWorker.RunWorkerAsync()
+        Next
+        If f._Settings.SupportsDriverPoints Then Member(Of Timer)(f, "tmrReadDriverPoints").Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Stops the workers and timers as closing the form does, without its saving.
+    ''' </summary>
+    Friend Sub Finish(ByVal f As frmMain)
+        f.bgw_XmitTCPCancel = True
+        f.bgw_XMitLogCancel = True
+        f.bgw_RMonitorLogCancel = True
+        f.bgw_TelemetryLogCancel = True
+        f.bgw_DriverPointsCancel = True
+        f.Dispose()
+    End Sub
+
     Friend Function DataFolder() As String
         Return Path.Combine(Environment.GetEnvironmentVariable("XDG_DATA_HOME"), "RaceDataViewer")
     End Function
@@ -112,6 +143,22 @@ Friend Module FormHelper
     ''' Hands the next modal window (a dialog or message box) to the handler once it is open, as a
     ''' person at the screen would.
     ''' </summary>
+    ''' <summary>
+    ''' Types the text, if given, into the window's text box and presses its default button.
+    ''' </summary>
+    Friend Sub Answer(ByVal frm As Form, Optional ByVal sText As String = Nothing)
+        If sText IsNot Nothing Then
+            For Each oBox As TextBox In AllControls(frm).OfType(Of TextBox)
+                oBox.Text = sText
+            Next
+        End If
+        frm.AcceptButton.PerformClick()
+    End Sub
+
+    Friend Function AllControls(ByVal oParent As Control) As IEnumerable(Of Control)
+        Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
     Friend Sub OnNextDialog(ByVal oHandler As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 50}
         AddHandler tmr.Tick, Sub()

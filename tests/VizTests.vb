@@ -126,8 +126,10 @@ Public Class VizTests
         Dim lstFilters As ListBox = Member(Of ListBox)(f, "lstAvailableFilters")
         Assert.Equal({"CLS:1", "CLS:2", "NAT:CAN", "NAT:USA"}, lstFilters.Items.Cast(Of String))
 
+        ' the filter runs on every second heartbeat
         lstFilters.SelectedItem = "NAT:USA"
         lstQueue.Clear()
+        Heartbeat(f)
         Heartbeat(f)
         Dim sSent As String = Queued(f)
         Assert.Contains("/SMM/FilteredPos1.DriverNickName|OBrien" & vbNullChar, sSent)
@@ -138,16 +140,19 @@ Public Class VizTests
         lstFilters.SelectedItem = "CLS:2"
         lstQueue.Clear()
         Heartbeat(f)
+        Heartbeat(f)
         Assert.Contains("/SMM/FilteredPos1.DriverNickName|Lee" & vbNullChar, Queued(f))
 
         ' a plain key is a nationality
         SetField(f, "_SelectedFilter", "CAN")
         lstQueue.Clear()
         Heartbeat(f)
+        Heartbeat(f)
         Assert.Contains("/SMM/FilteredPos1.DriverNickName|Lee" & vbNullChar, Queued(f))
 
         Handler(f, "btnClearFilter_Click")
         lstQueue.Clear()
+        Heartbeat(f)
         Heartbeat(f)
         Assert.DoesNotContain("/SMM/FilteredPos", Queued(f))
         f.Dispose()

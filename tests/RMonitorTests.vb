@@ -19,11 +19,11 @@ Public Class RMonitorTests
                                       Handler(f, "tmrRMonitorFeeder_Tick")
                                       Return Member(Of DataGridView)(f, "dgvDriverInfo").Rows.Count = 1
                                   End Function))
+            Assert.Equal(Color.LightGreen, Label(f, "lblRMonitorStatusDESC").BackColor)
         End Using
         oListener.Stop()
 
         Assert.Equal("Lee", Cell(f, "dgvDriverInfo", 0, 4))
-        Assert.Equal(Color.LightGreen, Label(f, "lblRMonitorStatusDESC").BackColor)
         f.Dispose()
     End Sub
 

@@ -160,15 +160,14 @@ Friend Module FormHelper
     End Function
 
     Friend Sub OnNextDialog(ByVal oHandler As Action(Of Form))
+        Dim oBefore As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         Dim tmr As New Timer With {.Interval = 50}
         AddHandler tmr.Tick, Sub()
-                                 For Each frm As Form In Application.OpenForms
-                                     If frm.Modal AndAlso frm.Visible Then
-                                         tmr.Stop()
-                                         oHandler(frm)
-                                         Exit Sub
-                                     End If
-                                 Next
+                                 Dim oDialog As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(frm) frm.Modal AndAlso frm.Visible AndAlso Not oBefore.Contains(frm))
+                                 If oDialog IsNot Nothing Then
+                                     tmr.Stop()
+                                     oHandler(oDialog)
+                                 End If
                              End Sub
         tmr.Start()
     End Sub

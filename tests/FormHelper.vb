@@ -11,10 +11,15 @@ Friend Module FormHelper
 
     Private Const AnyMember As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
-    Friend Function NewForm() As frmMain
-        Dim sData As String = Path.Combine(Path.GetTempPath, "rdv-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(sData)
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", sData)
+    ''' <summary>
+    ''' A new form in a fresh data folder, or, with bSameFolder, the next start in the same one.
+    ''' </summary>
+    Friend Function NewForm(Optional ByVal bSameFolder As Boolean = False) As frmMain
+        If Not bSameFolder Then
+            Dim sData As String = Path.Combine(Path.GetTempPath, "rdv-" & Guid.NewGuid.ToString("N"))
+            Directory.CreateDirectory(sData)
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", sData)
+        End If
         Dim f As New frmMain
         f.CreateControl()
         Dim hWnd As IntPtr = f.Handle
@@ -22,15 +27,28 @@ Friend Module FormHelper
     End Function
 
     ''' <summary>
-    ''' Runs Form1_Load as the program does (answering the location prompt and the licence error),
-    ''' then what frmMain_SetUI runs behind a passing licence check.
+    ''' Runs Form1_Load as the program does, answering the location prompt on a first start and the
+    ''' licence error.
+    ''' </summary>
+    Friend Sub LoadForm(ByVal f As frmMain)
+        OnNextDialog(AddressOf AnswerStartDialog)
+        Handler(f, "Form1_Load")
+    End Sub
+
+    Private Sub AnswerStartDialog(ByVal oDialog As Form)
+        If AllControls(oDialog).OfType(Of TextBox).Any Then
+            OnNextDialog(AddressOf AnswerStartDialog)
+            Answer(oDialog, "Track One")
+        Else
+            Answer(oDialog)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Loads the form, then runs what frmMain_SetUI runs behind a passing licence check.
     ''' </summary>
     Friend Sub LoadBehindLicence(ByVal f As frmMain)
-        OnNextDialog(Sub(oInputBox)
-                         OnNextDialog(Sub(oMessage) Answer(oMessage))
-                         Answer(oInputBox, "Track One")
-                     End Sub)
-        Handler(f, "Form1_Load")
+        LoadForm(f)
         CallPrivate(f, "MatchUIToSettings")
         CallPrivate(f, "LoadVizRT_Hosts")
         CallPrivate(f, "StartTimers")
@@ -152,6 +170,14 @@ Friend Module FormHelper
                 oBox.Text = sText
             Next
         End If
+        frm.AcceptButton.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Types the path into a file dialog's file name box and presses Open or Save.
+    ''' </summary>
+    Friend Sub AnswerFile(ByVal frm As Form, ByVal sPath As String)
+        AllControls(frm).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sPath
         frm.AcceptButton.PerformClick()
     End Sub
 

@@ -1,0 +1,100 @@
+Imports System.Net
+Imports System.Net.Sockets
+
+Public Class PointsTests
+
+    ''' <summary>
+    ''' Ten drivers, 1000 points down by 10 each; the second has the suffix "Jr".
+    ''' </summary>
+    Private Shared Function PointsJson() As String
+        Return "[" & String.Join(",", Enumerable.Range(0, 10).Select(Function(i) String.Format(
+            "{{""points_position"":{0},""first_name"":""Dan{0}"",""last_name"":""Eve"",""driver_suffix"":""{1}"",""points"":{2}}}",
+            i + 1, If(i = 1, "Jr", ""), 1000 - 10 * i))) & "]"
+    End Function
+
+    Private Shared Function NewPointsForm() As frmMain
+        Dim f As frmMain = NewForm()
+        f._Settings.DriverPoints_VBL_LastName = True
+        f._Settings.DriverPoints_VBL_Delta_To_Cutoff = True
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub JsonQueuesPointsWithSuffixAndCutoffDeltasOnce()
+        Dim f As frmMain = NewPointsForm()
+
+        CallPrivate(f, "ProcessPointsJSON", PointsJson)
+
+        Dim sSent As String = Queued(f)
+        Assert.Contains("/SMM/PTS1.points-position|1" & vbNullChar, sSent)
+        Assert.Contains("/SMM/PTS2.last_name|Eve_Jr" & vbNullChar, sSent)
+        Assert.Contains("/SMM/PTS2.driver_name4gfx|dan2_eve_jr" & vbNullChar, sSent)
+        ' cutoff position 8: above it against the ninth, at or below it against the eighth
+        Assert.Contains("/SMM/PTS1.deltatocutoff|+80" & vbNullChar, sSent)
+        Assert.Contains("/SMM/PTS8.deltatocutoff|+10" & vbNullChar, sSent)
+        Assert.Contains("/SMM/PTS9.deltatocutoff|-10" & vbNullChar, sSent)
+        Assert.Contains("/SMM/PTS10.deltatocutoff|-20" & vbNullChar, sSent)
+
+        Member(Of List(Of String))(f, "lstVizCommands").Clear()
+        CallPrivate(f, "ProcessPointsJSON", PointsJson)
+        Assert.Empty(Member(Of List(Of String))(f, "lstVizCommands"))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub WorkerReadsUrlWithCredentials()
+        Dim oTcp As New TcpListener(IPAddress.Loopback, 0)
+        oTcp.Start()
+        Dim iPort As Integer = CType(oTcp.LocalEndpoint, IPEndPoint).Port
+        oTcp.Stop()
+        Dim oServer As New HttpListener With {.AuthenticationSchemes = AuthenticationSchemes.Basic}
+        oServer.Prefixes.Add("http://127.0.0.1:" & iPort & "/")
+        oServer.Start()
+        Dim sCredentials As String = ""
+        Dim oServe As New Threading.Thread(Sub()
+                                               Dim oContext As HttpListenerContext = oServer.GetContext()
+                                               Dim oUser As HttpListenerBasicIdentity = CType(oContext.User.Identity, HttpListenerBasicIdentity)
+                                               sCredentials = oUser.Name & ":" & oUser.Password
+                                               Dim bJson As Byte() = Text.Encoding.UTF8.GetBytes(PointsJson)
+                                               oContext.Response.ContentType = "application/json"
+                                               oContext.Response.OutputStream.Write(bJson, 0, bJson.Length)
+                                               oContext.Response.Close()
+                                           End Sub)
+        oServe.IsBackground = True
+        oServe.Start()
+
+        Dim f As frmMain = NewPointsForm()
+        With f._Settings
+            .SupportsDriverPoints = True
+            .DriverPoints_URL = "http://127.0.0.1:" & iPort & "/points"
+            .DriverPoints_Username = "graphics"
+            .DriverPoints_Password = "s3cret"
+        End With
+        LoadBehindLicence(f)
+        Handler(f, "tmrReadDriverPoints_Tick")
+
+        Assert.True(WaitUntil(Function() Queued(f).Contains("/SMM/PTS9.deltatocutoff|-10"), 10000))
+        Assert.Equal("graphics:s3cret", sCredentials)
+        oServer.Stop()
+        Finish(f)
+    End Sub
+
+    <Fact>
+    Public Sub SettingsDialogStoresCredentialsAndBlankKeepsOld()
+        Dim f As frmMain = NewForm()
+        f._Settings.DriverPoints_Password = "old"
+        OnNextDialog(Sub(oDialog)
+                         Member(Of TextBox)(oDialog, "txtAPILogin_Username").Text = "graphics"
+                         Member(Of TextBox)(oDialog, "txtAPILogin_Password").Text = " "
+                         Member(Of Button)(oDialog, "OK_Button").PerformClick()
+                     End Sub)
+
+        Handler(f, "DriverPointsSettingsToolStripMenuItem_Click")
+
+        Assert.Equal("graphics", f._Settings.DriverPoints_Username)
+        Assert.Equal("old", f._Settings.DriverPoints_Password)
+        Assert.Contains("<DriverPoints_Username>graphics</DriverPoints_Username>", IO.File.ReadAllText(IO.Path.Combine(DataFolder, "Settings", "ProgramSettings.pgm")))
+        f.Dispose()
+    End Sub
+
+End Class

@@ -21,6 +21,8 @@ Friend Module FormHelper
             Environment.SetEnvironmentVariable("XDG_DATA_HOME", sData)
         End If
         Dim f As New frmMain
+        ' no Viz host unless a test names one
+        f._Settings.Viz_Primary_IPAddress = ""
         f.CreateControl()
         Dim hWnd As IntPtr = f.Handle
         Return f

@@ -4,27 +4,27 @@ Imports System.Net.Sockets
 Public Class RMonitorTests
 
     <Fact>
-    Public Sub FeedConnectsAndFillsDriverList()
+    Public Sub FeedConnectsFillsDriverListAndLogsRecords()
         Dim oListener As New TcpListener(IPAddress.Loopback, 0)
         oListener.Start()
         Dim f As frmMain = NewForm()
         f._Settings.RMonitorIPAddress = "127.0.0.1"
         f._Settings.RMonitorIPPort = CType(oListener.LocalEndpoint, IPEndPoint).Port.ToString
+        LoadBehindLicence(f)
 
         Handler(f, "tmrTCPClientCheck_Tick")
         Using oPeer As TcpClient = oListener.AcceptTcpClient()
             Dim bRecords As Byte() = Text.Encoding.ASCII.GetBytes("$A,""1001"",""7"",1,""Ann"",""Lee"",""USA"",1" & vbCrLf & "$F,10,""00:09:30"",""14:00:30"",""00:05:00"",""Green """ & vbCrLf)
             oPeer.GetStream.Write(bRecords, 0, bRecords.Length)
-            Assert.True(WaitUntil(Function()
-                                      Handler(f, "tmrRMonitorFeeder_Tick")
-                                      Return Member(Of DataGridView)(f, "dgvDriverInfo").Rows.Count = 1
-                                  End Function))
+            Assert.True(WaitUntil(Function() Member(Of DataGridView)(f, "dgvDriverInfo").Rows.Count = 1))
             Assert.Equal(Color.LightGreen, Label(f, "lblRMonitorStatusDESC").BackColor)
         End Using
         oListener.Stop()
 
         Assert.Equal("Lee", Cell(f, "dgvDriverInfo", 0, 4))
-        f.Dispose()
+        Assert.Matches("RMonitorLog_\d+\.txt$", f._sRMonitorLogPath)
+        Assert.True(WaitUntil(Function() IO.File.Exists(f._sRMonitorLogPath) AndAlso IO.File.ReadAllText(f._sRMonitorLogPath).Contains(" >>> $A,""1001""")))
+        Finish(f)
     End Sub
 
     <Fact>

@@ -30,29 +30,37 @@ Public Class TelemetryTests
     End Sub
 
     <Fact>
-    Public Sub NascarFeedQueuesFeatureCarValuesAndLogsPackets()
+    Public Sub NascarFeedSendsFeatureCarValuesAndLogsPackets()
         Dim oListener As New TcpListener(IPAddress.Loopback, 0)
         oListener.Start()
+        Dim oViz As New TcpListener(IPAddress.Loopback, 0)
+        oViz.Start()
         Dim f As frmMain = NewTelemetryForm("nascar")
         f._Settings.TelemetryIPAddress = "127.0.0.1"
         f._Settings.TelemetryIPPort = CType(oListener.LocalEndpoint, IPEndPoint).Port.ToString
+        f._Settings.Viz_Primary_IPAddress = "127.0.0.1"
+        f._Settings.Viz_Primary_Port = CType(oViz.LocalEndpoint, IPEndPoint).Port
+        LoadBehindLicence(f)
+        Dim sExpected As String = "/SMM/CarSpeed|182.4" & vbNullChar & "/SMM/CarRPM|9100" & vbNullChar & "/SMM/CarThrottle|100" & vbNullChar & "/SMM/CarBrake|0" & vbNullChar
 
         Handler(f, "tmrTelemetryClientCheck_Tick")
-        Using oPeer As TcpClient = oListener.AcceptTcpClient()
+        Using oPeer As TcpClient = oListener.AcceptTcpClient(), oVizPeer As TcpClient = oViz.AcceptTcpClient()
+            Assert.True(WaitUntil(Function() Label(f, "lblTelemetryStatusDESC").BackColor = Color.LightGreen))
             Dim bPackets As Byte() = Text.Encoding.ASCII.GetBytes("$1002,150.0,8000,50,10" & vbCrLf & "$1001,182.4,9100,100,0" & vbCrLf)
             oPeer.GetStream.Write(bPackets, 0, bPackets.Length)
+            Dim bReceived(sExpected.Length - 1) As Byte
+            Dim iRead As Integer = 0
             Assert.True(WaitUntil(Function()
-                                      Handler(f, "tmrTelemFeeder_Tick")
-                                      Return Member(Of List(Of String))(f, "lstTelemetryLogs").Count = 2
+                                      If oVizPeer.Available > 0 Then iRead += oVizPeer.GetStream.Read(bReceived, iRead, bReceived.Length - iRead)
+                                      Return iRead = bReceived.Length
                                   End Function))
-            Assert.Equal(Color.LightGreen, Label(f, "lblTelemetryStatusDESC").BackColor)
+            Assert.Equal(sExpected, Text.Encoding.ASCII.GetString(bReceived))
         End Using
         oListener.Stop()
+        oViz.Stop()
 
-        Assert.Equal({"/SMM/CarSpeed|182.4" & vbNullChar, "/SMM/CarRPM|9100" & vbNullChar, "/SMM/CarThrottle|100" & vbNullChar, "/SMM/CarBrake|0" & vbNullChar},
-                     Member(Of List(Of String))(f, "lstVizCommands"))
-        Assert.Equal("$1001,182.4,9100,100,0" & vbCr, Member(Of List(Of String))(f, "lstTelemetryLogs")(1))
-        f.Dispose()
+        Assert.True(WaitUntil(Function() IO.File.Exists(f._sTelemetryLogPath) AndAlso IO.File.ReadAllText(f._sTelemetryLogPath).Contains(" >>> $1001,182.4,9100,100,0" & vbCr)))
+        Finish(f)
     End Sub
 
     <Fact>

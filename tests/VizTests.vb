@@ -28,6 +28,7 @@ Public Class VizTests
     Private Shared Function NewVizForm(ByVal sProtocol As String, ByVal iPort As Integer) As frmMain
         Dim f As frmMain = NewForm()
         f._Settings.Viz_Protocol = sProtocol
+        f._Settings.Viz_Primary_IPAddress = "127.0.0.1"
         f._Settings.Viz_Primary_Port = iPort
         f._Settings.Flag = True
         f._Settings.LapsToGo = True

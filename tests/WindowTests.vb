@@ -44,6 +44,7 @@ Public Class WindowTests
         Dim oFeed As New TcpListener(IPAddress.Loopback, 0)
         oFeed.Start()
         Dim f As frmMain = NewForm()
+        f._Settings.Viz_Primary_IPAddress = "127.0.0.1"
         f._Settings.Viz_Primary_Port = CType(oViz.LocalEndpoint, IPEndPoint).Port
         f._Settings.RMonitorIPAddress = "127.0.0.1"
         f._Settings.RMonitorIPPort = CType(oFeed.LocalEndpoint, IPEndPoint).Port.ToString

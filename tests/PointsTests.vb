@@ -42,6 +42,25 @@ Public Class PointsTests
     End Sub
 
     <Fact>
+    Public Sub LoadJsonFileStopsPollingAndQueuesPoints()
+        Dim f As frmMain = NewPointsForm()
+        Dim sFile As String = IO.Path.Combine(IO.Path.GetTempPath, Guid.NewGuid.ToString("N") & ".json")
+        IO.File.WriteAllText(sFile, PointsJson)
+        Dim tmrPoints As Timer = Member(Of Timer)(f, "tmrReadDriverPoints")
+        tmrPoints.Enabled = True
+        OnNextDialog(Sub(oMessage)
+                         OnNextDialog(Sub(oDialog) AnswerFile(oDialog, sFile))
+                         Answer(oMessage)
+                     End Sub)
+
+        Handler(f, "LoadDriverPointsJSONFileToolStripMenuItem_Click")
+
+        Assert.False(tmrPoints.Enabled)
+        Assert.Contains("/SMM/PTS2.last_name|Eve_Jr" & vbNullChar, Queued(f))
+        f.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub WorkerReadsUrlWithCredentials()
         Dim oTcp As New TcpListener(IPAddress.Loopback, 0)
         oTcp.Start()

@@ -23,6 +23,11 @@ Public Class StartTests
         ' nothing behind the licence check has started
         Assert.False(f.bgw_Xmit_TCP.IsBusy)
         f.Dispose()
+
+        ' no licence file and no licence server: the check itself refuses
+        Dim f2 As frmMain = NewForm()
+        Assert.False(CBool(CallPrivate(f2, "LicenseCheck", "")))
+        f2.Dispose()
     End Sub
 
 End Class

@@ -72,6 +72,27 @@ Friend Module FormHelper
         f.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' A listener on a free loopback port, standing in for a feed or a Viz host.
+    ''' </summary>
+    Friend Function StartListener() As Net.Sockets.TcpListener
+        StartListener = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        StartListener.Start()
+    End Function
+
+    Friend Function PortOf(ByVal oListener As Net.Sockets.TcpListener) As Integer
+        Return CType(oListener.LocalEndpoint, Net.IPEndPoint).Port
+    End Function
+
+    ''' <summary>
+    ''' A loopback port nobody listens on.
+    ''' </summary>
+    Friend Function FreePort() As Integer
+        Dim oListener As Net.Sockets.TcpListener = StartListener()
+        FreePort = PortOf(oListener)
+        oListener.Stop()
+    End Function
+
     Friend Function DataFolder() As String
         Return Path.Combine(Environment.GetEnvironmentVariable("XDG_DATA_HOME"), "RaceDataViewer")
     End Function

@@ -62,10 +62,7 @@ Public Class PointsTests
 
     <Fact>
     Public Sub WorkerReadsUrlWithCredentials()
-        Dim oTcp As New TcpListener(IPAddress.Loopback, 0)
-        oTcp.Start()
-        Dim iPort As Integer = CType(oTcp.LocalEndpoint, IPEndPoint).Port
-        oTcp.Stop()
+        Dim iPort As Integer = FreePort()
         Dim oServer As New HttpListener With {.AuthenticationSchemes = AuthenticationSchemes.Basic}
         oServer.Prefixes.Add("http://127.0.0.1:" & iPort & "/")
         oServer.Start()

@@ -5,11 +5,10 @@ Public Class RMonitorTests
 
     <Fact>
     Public Sub FeedConnectsFillsDriverListAndLogsRecords()
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
+        Dim oListener As TcpListener = StartListener()
         Dim f As frmMain = NewForm()
         f._Settings.RMonitorIPAddress = "127.0.0.1"
-        f._Settings.RMonitorIPPort = CType(oListener.LocalEndpoint, IPEndPoint).Port.ToString
+        f._Settings.RMonitorIPPort = PortOf(oListener).ToString
         LoadBehindLicence(f)
 
         Handler(f, "tmrTCPClientCheck_Tick")
@@ -29,13 +28,9 @@ Public Class RMonitorTests
 
     <Fact>
     Public Sub FailedConnectShowsRed()
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        Dim iPort As Integer = CType(oListener.LocalEndpoint, IPEndPoint).Port
-        oListener.Stop()
         Dim f As frmMain = NewForm()
         f._Settings.RMonitorIPAddress = "127.0.0.1"
-        f._Settings.RMonitorIPPort = iPort.ToString
+        f._Settings.RMonitorIPPort = FreePort.ToString
 
         Handler(f, "tmrTCPClientCheck_Tick")
 

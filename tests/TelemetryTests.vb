@@ -31,15 +31,13 @@ Public Class TelemetryTests
 
     <Fact>
     Public Sub NascarFeedSendsFeatureCarValuesAndLogsPackets()
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        Dim oViz As New TcpListener(IPAddress.Loopback, 0)
-        oViz.Start()
+        Dim oListener As TcpListener = StartListener()
+        Dim oViz As TcpListener = StartListener()
         Dim f As frmMain = NewTelemetryForm("nascar")
         f._Settings.TelemetryIPAddress = "127.0.0.1"
-        f._Settings.TelemetryIPPort = CType(oListener.LocalEndpoint, IPEndPoint).Port.ToString
+        f._Settings.TelemetryIPPort = PortOf(oListener).ToString
         f._Settings.Viz_Primary_IPAddress = "127.0.0.1"
-        f._Settings.Viz_Primary_Port = CType(oViz.LocalEndpoint, IPEndPoint).Port
+        f._Settings.Viz_Primary_Port = PortOf(oViz)
         LoadBehindLicence(f)
         Dim sExpected As String = "/SMM/CarSpeed|182.4" & vbNullChar & "/SMM/CarRPM|9100" & vbNullChar & "/SMM/CarThrottle|100" & vbNullChar & "/SMM/CarBrake|0" & vbNullChar
 

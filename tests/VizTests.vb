@@ -4,13 +4,6 @@ Imports System.Net.Sockets
 
 Public Class VizTests
 
-    Private Shared Function FreePort() As Integer
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        FreePort = CType(oListener.LocalEndpoint, IPEndPoint).Port
-        oListener.Stop()
-    End Function
-
     Private Shared Function ReadBytes(ByVal oPeer As TcpClient, ByVal iCount As Integer) As String
         Dim bData(iCount - 1) As Byte
         Dim iRead As Integer = 0
@@ -37,9 +30,8 @@ Public Class VizTests
 
     <Fact>
     Public Sub TcpHostReceivesQueuedCommandsAndLogs()
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        Dim f As frmMain = NewVizForm("TCP", CType(oListener.LocalEndpoint, IPEndPoint).Port)
+        Dim oListener As TcpListener = StartListener()
+        Dim f As frmMain = NewVizForm("TCP", PortOf(oListener))
         LoadBehindLicence(f)
 
         Using oPeer As TcpClient = oListener.AcceptTcpClient()
@@ -69,11 +61,10 @@ Public Class VizTests
 
     <Fact>
     Public Sub DeadPrimaryShowsRedAndBackupStillReceives()
-        Dim oBackup As New TcpListener(IPAddress.Loopback, 0)
-        oBackup.Start()
+        Dim oBackup As TcpListener = StartListener()
         Dim f As frmMain = NewVizForm("TCP", FreePort())
         f._Settings.Viz_Backup_IPAddress = "localhost"
-        f._Settings.Viz_Backup_Port = CType(oBackup.LocalEndpoint, IPEndPoint).Port
+        f._Settings.Viz_Backup_Port = PortOf(oBackup)
         LoadBehindLicence(f)
 
         Using oPeer As TcpClient = oBackup.AcceptTcpClient()

@@ -39,15 +39,13 @@ Public Class WindowTests
 
     <Fact>
     Public Sub ClosingRemovesVizHostDisconnectsAndStopsWorkers()
-        Dim oViz As New TcpListener(IPAddress.Loopback, 0)
-        oViz.Start()
-        Dim oFeed As New TcpListener(IPAddress.Loopback, 0)
-        oFeed.Start()
+        Dim oViz As TcpListener = StartListener()
+        Dim oFeed As TcpListener = StartListener()
         Dim f As frmMain = NewForm()
         f._Settings.Viz_Primary_IPAddress = "127.0.0.1"
-        f._Settings.Viz_Primary_Port = CType(oViz.LocalEndpoint, IPEndPoint).Port
+        f._Settings.Viz_Primary_Port = PortOf(oViz)
         f._Settings.RMonitorIPAddress = "127.0.0.1"
-        f._Settings.RMonitorIPPort = CType(oFeed.LocalEndpoint, IPEndPoint).Port.ToString
+        f._Settings.RMonitorIPPort = PortOf(oFeed).ToString
         LoadBehindLicence(f)
         Handler(f, "tmrTCPClientCheck_Tick")
 

@@ -40,8 +40,8 @@ Public Class clsTelemeteryParser
 
         Select Case bPass
             Case STX
-                ' An STX in the middle of a packet discards what was collected.
-                ReDim myBytes(iMaxBytes)
+                ' An STX in the middle of a packet discards what was collected; only bytes up to
+                ' iNextBytePos are read, so the buffer is reused as it is.
                 myBytes(0) = bPass
                 bInPacket = True
                 iNextBytePos = 1

@@ -52,9 +52,9 @@ Public Class clsIndyCar
                 rs = ReadState.InPacket
                 iNextBytePos = 1
             Case ETX
-                ' Reached before any '$' has been seen, or when the frame has filled the buffer.
-                ' Either way the ETX is ignored and no packet is raised.
-                If iNextBytePos = 1024 Then
+                ' Reached before any '$' has been seen, when the frame has filled the buffer, or
+                ' after this frame's ETX. Either way the ETX is ignored and no packet is raised.
+                If iNextBytePos = 1024 Or rs = ReadState.EndReached Then
                     Exit Sub
                 End If
 
@@ -145,19 +145,16 @@ Public Class clsIndyCar
 
 
 
-            ' The copied bytes include the ETX, so the last field still ends with a carriage
-            ' return.
-            sMSGArray = sString.Split(CType("?", Char()))
+            ' The copied bytes include the ETX, which is cut off so the last field ends clean.
+            sMSGArray = sString.TrimEnd(ChrW(ETX)).Split(CType("?", Char()))
             If Not sMSGArray Is Nothing Then
                 Dim sCommand As String = ""
                 If sMSGArray.Length > 0 Then
                     sCommand = sMSGArray(0).Trim.ToUpper
 
-                    If Not sCommand Is Nothing AndAlso Not sCommand.Trim = "" Then
+                    ' A frame with fewer than four fields is dropped.
+                    If Not sCommand Is Nothing AndAlso Not sCommand.Trim = "" AndAlso sMSGArray.Length > 3 Then
 
-                        ' Fields 0 to 3 are read without a length check. A frame with fewer than
-                        ' four fields raises IndexOutOfRangeException here, and this method does
-                        ' not catch it.
                         Dim sCmd As String = sMSGArray(0)
                         Dim sReg As String = sMSGArray(1)
                         Dim sESC As String = sMSGArray(2)
@@ -362,8 +359,7 @@ Public Class clsIndyCar
         If Not sHEX.Trim = "" Then
             err = False
             Try
-                ' AllowHexSpecifier takes no "0x" prefix, sign or surrounding whitespace. A
-                ' trailing carriage return makes the parse fail.
+                ' AllowHexSpecifier takes no "0x" prefix, sign or surrounding whitespace.
                 ul = UInt64.Parse(sHEX, Globalization.NumberStyles.AllowHexSpecifier)
             Catch ex As Exception
                 err = True

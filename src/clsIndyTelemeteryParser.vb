@@ -60,7 +60,8 @@ Public Class clsIndyTelemeteryParser
                 rs = ReadState.InPacket
                 iNextBytePos = 1
             Case ETX
-                If iNextBytePos = -255 Then
+                ' A second ETX after the packet's own waits for the next STX.
+                If iNextBytePos = -255 Or rs = ReadState.EndReached Then
                     Exit Sub
                 End If
                 ' ETX is stored without advancing iNextBytePos. ValidatePacket finds its position
@@ -257,7 +258,7 @@ Public Class clsIndyTelemeteryParser
         Public sGear As String = ""
     End Class
     ''' <summary>
-    ''' Holds the values last sent to listeners. It is kept across car switches.
+    ''' Holds the values last sent to listeners; a switch to another car starts it anew.
     ''' </summary>
     Private LastTelemUpdateValues As New DriverTelem()
 
@@ -277,19 +278,18 @@ Public Class clsIndyTelemeteryParser
 
 
         ' update if updated. Browsers designed to allow for only one of these events on a timer.
-        If LastTelemUpdateValues.sCar <> _SelectedCar Then
+        If LastTelemUpdateValues.sCar <> _SelectedCar.Trim.ToLower Then
             RaiseEvent CarSpeed(sSpeed)
             RaiseEvent CarRPM(sRPM)
             RaiseEvent CarGear(sGear)
             RaiseEvent CarThrottle(sThrottle)
             RaiseEvent CarBreak(sBreak)
             RaiseEvent CarSteering(sSteering)
-            LastTelemUpdateValues.sCar = _SelectedCar.Trim.ToLower
+            LastTelemUpdateValues = New DriverTelem With {.sCar = _SelectedCar.Trim.ToLower, .sSpeed = sSpeed, .sRPM = sRPM, .sGear = sGear, .sThrottle = sThrottle, .sBreak = sBreak, .sSteering = sSteering}
 
         Else
 
-            ' Each value is re-sent only when it differs from the last one sent. The full branch
-            ' above does not update these stored values.
+            ' Each value is re-sent only when it differs from the last one sent.
             If LastTelemUpdateValues.sBreak <> sBreak Then
                 RaiseEvent CarBreak(sBreak)
                 LastTelemUpdateValues.sBreak = sBreak

@@ -62,8 +62,8 @@ Public Class clsRMonitorParser
             Case Is = ETX
                 ' At 1024, either no STX has been seen or the buffer is full. Data stops at index
                 ' 1023, so a packet with more than 1022 bytes between STX and ETX is dropped
-                ' whole.
-                If iNextBytePos = 1024 Then Exit Sub
+                ' whole. A second ETX after the packet's own waits for the next STX too.
+                If iNextBytePos = 1024 Or rs = ReadState.EndReached Then Exit Sub
                 myBytes(iNextBytePos) = bPass
                 rs = ReadState.EndReached
 
@@ -253,8 +253,8 @@ Public Class clsRMonitorParser
             sRaceClassID = ""
             sRaceClassDesc = ""
             If sMSG(0) IsNot Nothing And sMSG(1) IsNot Nothing Then
-                ' A class with a blank description is not reported.
-                If sMSG(1).Trim <> "" Then
+                ' A class with a blank description, quoted or not, is not reported.
+                If sMSG(1).Replace(Chr(34), "").Trim <> "" Then
                     sRaceClassDesc = sMSG(1).Trim.Replace(Chr(34), "").Trim
                     sRaceClassID = sMSG(0).Trim.Replace(Chr(34), "").Trim
                     RaiseEvent C_NewTrackInfo_Class(sRaceClassID, sRaceClassDesc)

@@ -19,6 +19,7 @@ Public Class clsDriver
             .CarRPM = Me.CarRPM
             .CarThrottle = Me.CarThrottle
             .CarBreak = Me.CarBreak
+            .CarSteering = Me.CarSteering
             .Practice_BestLapMPH = Me.Practice_BestLapMPH
             .DriverSelected = Me.DriverSelected
             .DriverNickName = Me.DriverNickName
@@ -384,6 +385,7 @@ End Class
             .PTS_CarNumber = Me.PTS_CarNumber
             .PTS_Delta_To_Cutoff = Me.PTS_Delta_To_Cutoff
             .PTS_PointsPosition = Me.PTS_PointsPosition
+            .PTS_DriverNameForGraphics = Me.PTS_DriverNameForGraphics
             .PTS_Points = Me.PTS_Points
             .PTS_Bonus_Points = Me.PTS_Bonus_Points
             .PTS_Delta_Next = Me.PTS_Delta_Next

@@ -76,4 +76,26 @@ Public Class TelemetryTests
         f.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub IndyParserRaisesEachChangeOnceAlsoAfterACarSwitch()
+        Dim oParser As New clsIndyTelemeteryParser
+        Dim lstSpeeds As New List(Of String)
+        AddHandler oParser.CarSpeed, Sub(sSpeed) lstSpeeds.Add(sSpeed)
+        ' each packet ended by two CRs
+        Dim Pass As Action(Of String, String) = Sub(sCar, sSpeed)
+                                                   For Each b As Byte In Text.Encoding.ASCII.GetBytes("$P~" & sCar & "~0~0~0~0~0~0~" & sSpeed & "~9000~4~50~10~2.0" & vbCr & vbCr)
+                                                       oParser.PassByte(b)
+                                                   Next
+                                               End Sub
+
+        oParser.SelectedCarNumber = "1001"
+        Pass("1001", "176.0")
+        Pass("1001", "180.0")
+        oParser.SelectedCarNumber = "1002"
+        Pass("1002", "150.0")
+        Pass("1002", "180.0")
+
+        Assert.Equal({"176.0", "180.0", "150.0", "180.0"}, lstSpeeds)
+    End Sub
+
 End Class

@@ -526,6 +526,8 @@ Partial Public Class frmMain
 
 
     Private Sub bgw_DriverPoints_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgw_DriverPoints.RunWorkerCompleted
+        ' A cancelled worker has no result to read.
+        If e.Cancelled Then Exit Sub
         Dim PointsResultsJSON As String = e.Result
         If String.IsNullOrEmpty(PointsResultsJSON) = False Then
             ProcessPointsJSON(PointsResultsJSON)
@@ -553,7 +555,7 @@ Partial Public Class frmMain
             If lstPointsValues.Count > 0 Then
                 Dim iPointsIndex As Integer = 0
                 Dim iPointsCutOffPosition As Integer = -1
-                ' A cutoff of zero or less leaves every delta unset.
+                ' A cutoff of zero or less, or one with no driver below it, leaves every delta unset.
                 If _Settings IsNot Nothing AndAlso _Settings.DriverPoints_Playoff_Cutoff_Position > 0 Then
                     Try
                         iPointsCutOffPosition = _Settings.DriverPoints_Playoff_Cutoff_Position
@@ -562,7 +564,7 @@ Partial Public Class frmMain
                     End Try
                 End If
 
-                If iPointsCutOffPosition > 0 Then
+                If iPointsCutOffPosition > 0 And iPointsCutOffPosition < lstPointsValues.Count Then
                     For iPointsIndex = 0 To lstPointsValues.Count - 1
                         Dim iPTS_Points As Integer = -1
                         Try

@@ -49,9 +49,8 @@ Partial Public Class frmMain
             _PointsLeaders.Clear()
 
             Dim i As Integer = 0
-            ' The upper bound is inclusive, so a maximum of 4 reads indices 0 to 4, which is up to
-            ' five entries.
-            For i = 0 To intSize_PointsLeaders
+            ' A maximum of 4 reads indices 0 to 3, which is up to four entries.
+            For i = 0 To intSize_PointsLeaders - 1
 
                 Dim strSuffix As String
 

@@ -42,10 +42,8 @@ Partial Public Class frmMain
         iSafeDecimal = 0
 
 
-        ' The upper bound is inclusive, so the loop visits imaxPosition + 1 indices. With the
-        ' default of 4 it covers indices 0 through 4, which is five leaders. A setting of 10
-        ' covers 0 through 10, which is eleven leaders.
-        For iSafeDecimal = 0 To imaxPosition
+        ' With the default of 4 the loop covers indices 0 through 3, which is four leaders.
+        For iSafeDecimal = 0 To imaxPosition - 1
 
             ' ss collects every changed field for one position. When Values holds fewer entries
             ' than the loop covers, the extra indices leave ss empty and queue nothing.
@@ -963,8 +961,9 @@ Partial Public Class frmMain
                 FileReader.Close()
 
             Catch ex As Exception
-                ' Any failure to open or read, such as a missing or locked file, is swallowed
-                ' here. The user sees no message and nothing is processed.
+                ' Any failure to open or read, such as a missing or locked file, is logged and
+                ' nothing is processed.
+                LOG("Error reading " & sFileName & " : " & ex.Message, True)
                 bError = True
                 sFileData = ""
             End Try

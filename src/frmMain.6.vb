@@ -30,8 +30,7 @@ Partial Public Class frmMain
             ' that are dropped and the rest of the pass ends.
             If i >= 999 Then Exit Sub
             s = ""
-            ' Null entries queue nothing and add no last-sent entry, but they still use up their
-            ' slot number.
+            ' Null entries queue nothing, but they still use up their slot number.
             If Not tmpField(i) Is Nothing Then
                 bDoClear = False
                 ' A race position of 1000 or more marks the driver for clearing. Every enabled
@@ -39,11 +38,11 @@ Partial Public Class frmMain
                 ' value, and no difference check is made.
                 If tmpField(i).iCurrentRacePosition >= 1000 Then bDoClear = True
 
-                'create new driver object if we've not processed enough
-                If _LastSentFilteredRaceField.Count <= i Then
+                'create new driver objects if we've not processed enough
+                Do While _LastSentFilteredRaceField.Count <= i
                     Dim tmpDriver As New clsDriver
                     _LastSentFilteredRaceField.Add(tmpDriver)
-                End If
+                Loop
 
                 If bDoClear Then
                     ' Slot numbers are 1-based, so index i is sent as FilteredPos(i + 1). For

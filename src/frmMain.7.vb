@@ -98,7 +98,7 @@ Partial Public Class frmMain
         Dim iR_Ctr As Integer = 0
         If RF IsNot Nothing Then
             If RF.Count > 2 Then
-                For iR_Ctr = 1 To RF.Count - 2
+                For iR_Ctr = 1 To RF.Count - 1
                     If RF.Item(iR_Ctr).iCurrentRacePosition > RF.Item(iR_Ctr - 1).iCurrentRacePosition Then
 
                         ' The loop stops comparing at the first position of 1000 or more, so
@@ -113,9 +113,12 @@ Partial Public Class frmMain
                         Else
                             bRetVal = False
                             sVerboseErrorDesc = "The difference between iCurrentRacePositon Val[" & RF.Item(iR_Ctr).iCurrentRacePosition.ToString & "] for IDX[" & iR_Ctr.ToString & "] did not = 1 when compared to previous IDX value of " & RF.Item(iR_Ctr - 1).iCurrentRacePosition.ToString
+                            Exit For
                         End If
                     Else
+                        bRetVal = False
                         sVerboseErrorDesc = "iCurrentRacePositon Val[" & RF.Item(iR_Ctr).iCurrentRacePosition.ToString & "] for IDX[" & iR_Ctr.ToString & "] was < or = to previous IDX value of " & RF.Item(iR_Ctr - 1).iCurrentRacePosition.ToString
+                        Exit For
                     End If
                 Next iR_Ctr
             Else
@@ -221,6 +224,8 @@ Partial Public Class frmMain
                     ' at all.
                     For Each DR As clsDriver In _RaceField.ToList
                         If DR.iCurrentPracticePosition > iLastVal Then
+                            ' As in a new race, a position of 1000 ends the check.
+                            If DR.iCurrentPracticePosition = 1000 Then Exit For
                             Dim iTmp = DR.iCurrentPracticePosition - iLastVal
                             If iTmp > 1 Then
                                 bSomethingBad = False
@@ -357,7 +362,7 @@ Partial Public Class frmMain
                         ' Minutes and seconds are joined by a dot, so "00:05:30" becomes 330 s and
                         ' is sent as "5.30". Seconds are not zero-padded, so 305 s gives "5.5".
                         sTmpVal = CInt(Math.Floor(ts.TotalSeconds / 60)).ToString
-                        sFractionOfMinutesAsStr = CInt(ts.TotalSeconds Mod 60).ToString
+                        sFractionOfMinutesAsStr = CInt(Math.Floor(ts.TotalSeconds Mod 60)).ToString
                         Dim sTransmit As String = ""
                         If bFailedToParseTimeToGo_And_WeWillTransmitAsWhatWeReceived = False Then
                             sTransmit = "/SMM/TimeToGo|" & sTmpVal & "." & sFractionOfMinutesAsStr & vbNullChar

@@ -782,7 +782,7 @@ Partial Public Class frmMain
                 .ClassNumber = ControlChars.NullChar
                 .DriverAdditional = ControlChars.NullChar
                 .DriverFirstName = ControlChars.NullChar
-                .DriverFirstName = ControlChars.NullChar
+                .DriverLastName = ControlChars.NullChar
                 .DriverNationality = ControlChars.NullChar
                 .DriverNickName = ControlChars.NullChar
                 .DriverImageName = ControlChars.NullChar

@@ -65,7 +65,7 @@ Partial Public Class frmMain
         If _Settings IsNot Nothing AndAlso _Settings.RemoveTheseValues IsNot Nothing AndAlso _
             Not _Settings.RemoveTheseValues = "" AndAlso _Settings.RemoveTheseValues.Contains("|") Then
 
-            For Each sNoMore As String In _Settings.RemoveTheseValues.Split(New Char() {"|"c})
+            For Each sNoMore As String In _Settings.RemoveTheseValues.Split(New Char() {"|"c}, StringSplitOptions.RemoveEmptyEntries)
                 sCleanThis = sCleanThis.Trim.Replace(sNoMore, "").Trim
             Next
 
@@ -430,22 +430,18 @@ Partial Public Class frmMain
         ' If the driver is in the field replace it, otherwise add it with the regular encounter of a driver information
         bDoesExist = False
         If _RaceField IsNot Nothing AndAlso _RaceField.Count > 0 Then
-            ' The search for an existing entry only runs when the field has at least as many
-            ' entries as the reported position. Otherwise the car is appended below.
-            If _RaceField.Count >= CInt(VehiclePosition) Then
-                vv = 0
-                For vv = 0 To _RaceField.Count - 1
-                    If _RaceField(vv).VehicleRegistrationNumber.Trim.ToLower = VRegistrationNumber.Trim.ToLower Then
-                        bDoesExist = True
+            vv = 0
+            For vv = 0 To _RaceField.Count - 1
+                If _RaceField(vv).VehicleRegistrationNumber.Trim.ToLower = VRegistrationNumber.Trim.ToLower Then
+                    bDoesExist = True
 
-                        _RaceField(vv) = _DriverForThisField.Clone
-                        _RaceField(vv).iCurrentRacePosition = VehiclePosition
-                        _RaceField(vv).Race_NumberOfLaps = sLaps
-                        _RaceField(vv).Race_TotalTime = sTotalTime
-                        Exit For
-                    End If
-                Next
-            End If
+                    _RaceField(vv) = _DriverForThisField.Clone
+                    _RaceField(vv).iCurrentRacePosition = VehiclePosition
+                    _RaceField(vv).Race_NumberOfLaps = sLaps
+                    _RaceField(vv).Race_TotalTime = sTotalTime
+                    Exit For
+                End If
+            Next
         End If
 
         If Not bDoesExist Then

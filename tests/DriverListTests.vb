@@ -61,7 +61,8 @@ Public Class DriverListTests
         lstQueue.Clear()
         TelemetryTests.TickFeature(f, 0, False)
 
-        Assert.Equal({"/SMM/CarSpeed|" & vbNullChar & vbNullChar, "/SMM/SelectedDriver.DriverLastName|" & vbNullChar}, lstQueue)
+        ' compared as one string, so that each null character counts
+        Assert.Equal("/SMM/CarSpeed|" & vbNullChar & vbNullChar & "/SMM/SelectedDriver.DriverLastName|" & vbNullChar & vbNullChar, Queued(f))
         Assert.DoesNotContain(Member(Of List(Of clsDriver))(f, "_RaceField"), Function(d) d.DriverSelected)
         f.Dispose()
     End Sub

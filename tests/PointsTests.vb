@@ -3,10 +3,10 @@ Imports System.Net
 Public Class PointsTests
 
     ''' <summary>
-    ''' Ten drivers, 1000 points down by 10 each; the second has the suffix "Jr".
+    ''' Ten drivers, or the given number, 1000 points down by 10 each; the second has the suffix "Jr".
     ''' </summary>
-    Private Shared Function PointsJson() As String
-        Return "[" & String.Join(",", Enumerable.Range(0, 10).Select(Function(i) String.Format(
+    Private Shared Function PointsJson(Optional ByVal iDrivers As Integer = 10) As String
+        Return "[" & String.Join(",", Enumerable.Range(0, iDrivers).Select(Function(i) String.Format(
             "{{""points_position"":{0},""first_name"":""Dan{0}"",""last_name"":""Eve"",""driver_suffix"":""{1}"",""points"":{2}}}",
             i + 1, If(i = 1, "Jr", ""), 1000 - 10 * i))) & "]"
     End Function
@@ -36,6 +36,21 @@ Public Class PointsTests
 
         Member(Of List(Of String))(f, "lstVizCommands").Clear()
         CallPrivate(f, "ProcessPointsJSON", PointsJson)
+        Assert.Empty(Member(Of List(Of String))(f, "lstVizCommands"))
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub NoDriverBelowCutoffOrCancelledWorkerSendNoDeltas()
+        Dim f As frmMain = NewPointsForm()
+
+        ' eight drivers and cutoff position 8: nobody below the cutoff
+        CallPrivate(f, "ProcessPointsJSON", PointsJson(8))
+        Assert.Contains("/SMM/PTS8.last_name|Eve" & vbNullChar, Queued(f))
+        Assert.DoesNotContain("deltatocutoff|+", Queued(f))
+
+        Member(Of List(Of String))(f, "lstVizCommands").Clear()
+        CallPrivate(f, "bgw_DriverPoints_RunWorkerCompleted", f, New ComponentModel.RunWorkerCompletedEventArgs(Nothing, Nothing, True))
         Assert.Empty(Member(Of List(Of String))(f, "lstVizCommands"))
         f.Dispose()
     End Sub

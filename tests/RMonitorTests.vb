@@ -42,6 +42,7 @@ Public Class RMonitorTests
     <Fact>
     Public Sub RecordsFillGridsAndTrackInfo()
         Dim f As frmMain = NewForm()
+        f._Settings.RemoveTheseValues = "Jr|"
         FeedRace(f)
 
         Assert.Equal({"7", "1001", "1", "Ann", "OBrien", "", "ann_obrien", "USA"},
@@ -53,6 +54,13 @@ Public Class RMonitorTests
         Assert.Equal({"3", "-2 Laps", "-8.500"}, {0, 13, 14}.Select(Function(i) Cell(f, "dgvRaceField", 2, i)))
         Assert.Equal({"Test Speedway", "0.500", "1[Sportsman]", "Feature Race", "Green", "10"},
                      {"lblTrackNameVal", "lblTrackLengthVal", "lblRunClassVal", "lblRunDescVal", "lblFlagVal", "lblLapsToGoVal"}.Select(Function(s) Label(f, s).Text))
+
+        ' the configured value is removed from names; a second CR does not repeat the record
+        Dim lstRecords As List(Of String) = Member(Of List(Of String))(f, "lstRMonitorLogs")
+        lstRecords.Clear()
+        FeedRMonitor(f, "$A,""1004"",""10"",1,""Dan"",""Ray Jr"",""USA"",1" & vbCr)
+        Assert.Equal("Ray", Member(Of List(Of clsDriver))(f, "_Drivers").Single(Function(d) d.VehicleRegistrationNumber = "1004").DriverLastName)
+        Assert.Single(lstRecords)
         f.Dispose()
     End Sub
 
@@ -71,12 +79,36 @@ Public Class RMonitorTests
         Assert.Equal(1000, oField.Single(Function(d) d.VehicleRegistrationNumber = "1001").iCurrentRacePosition)
         Assert.Equal(1, oField.Single(Function(d) d.VehicleRegistrationNumber = "1002").iCurrentRacePosition)
 
+        ' a car already in the field at a position past the field's size is moved, not added again
+        FeedRMonitor(f, "$G,5,""1003"",9,""00:05:20.000""")
+        Assert.Equal(5, oField.Single(Function(d) d.VehicleRegistrationNumber = "1003").iCurrentRacePosition)
+        Assert.Equal(3, oField.Count)
+
         FeedRMonitor(f, "$I,""14:10:00.000"",""15 Dec 26""")
         Heartbeat(f)
         Assert.Empty(Member(Of List(Of clsDriver))(f, "_Drivers"))
         Assert.Empty(Member(Of List(Of clsDriver))(f, "_RaceField"))
         Assert.Equal("", Label(f, "lblTrackNameVal").Text)
         f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub FieldWithGapOrBrokenOrderIsInvalid()
+        ' 1, 2, 4: the last entry breaks the order; 1, 3, 4, 5: a gap before steps of one
+        For Each iPositions As Integer() In {New Integer() {1, 2, 4}, New Integer() {1, 3, 4, 5}}
+            Dim f As frmMain = NewForm()
+            FeedRMonitor(f, iPositions.Select(Function(iPos, i) String.Format("$G,{0},""{1}"",10,""00:05:0{2}.000""", iPos, 1001 + i, i)).ToArray)
+            Heartbeat(f)
+            Assert.Contains("ERROR! Heartbeat_CompareFieldInfo: ValidateRaceField_byRacePOS returned FALSE", Member(Of ListBox)(f, "lstLogs").Items.Cast(Of String))
+            f.Dispose()
+        Next
+
+        ' after a new race, practice positions that end in 1000 still pass
+        Dim f2 As frmMain = NewForm()
+        SetField(f2, "bNewRace", False)
+        SetField(f2, "_RaceField", {1, 2, 1000}.Select(Function(iPos) New clsDriver With {.iCurrentPracticePosition = iPos}).ToList)
+        Assert.True(CBool(CallPrivate(f2, "ValidateRaceField_byPracPOS", Member(Of List(Of clsDriver))(f2, "_RaceField"))))
+        f2.Dispose()
     End Sub
 
     <Fact>

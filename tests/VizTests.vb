@@ -114,6 +114,11 @@ Public Class VizTests
     Public Sub FilterSendsMatchingDriversPaddedUntilCleared()
         Dim f As frmMain = NewForm()
         Dim lstQueue As List(Of String) = Member(Of List(Of String))(f, "lstVizCommands")
+        ' a null entry sends nothing but keeps its slot
+        f._Settings.DriverLastName = True
+        CallPrivate(f, "Transmit_FilteredField", New List(Of clsDriver) From {Nothing, New clsDriver With {.DriverLastName = "Zed", .iCurrentRacePosition = 2}})
+        Assert.Equal({"/SMM/FilteredPos2.DriverNickName|Zed" & vbNullChar & "/SMM/FilteredPos2.DriverLastName|Zed" & vbNullChar}, lstQueue)
+        f._Settings.DriverLastName = False
         FeedRace(f)
         Dim lstFilters As ListBox = Member(Of ListBox)(f, "lstAvailableFilters")
         Assert.Equal({"CLS:1", "CLS:2", "NAT:CAN", "NAT:USA"}, lstFilters.Items.Cast(Of String))

@@ -34,13 +34,13 @@ Partial Public Class frmMain
         ' Settings load first because the lines below append file names to the log folder paths
         ' read here.
         ReadGlobProgramSettings()
-        ' The date and time parts are not zero-padded. A month of 3, day 7, hour 9 and minute 5
-        ' add "3795" after the year. Now is read again for each part and on each line, so the four
-        ' log names can differ if a minute boundary passes.
-        _sVizLogPath = _sVizLogPath & "VizLog_" & Now.Date.Year.ToString & Now.Date.Month.ToString & Now.Date.Day.ToString & Now.TimeOfDay.Hours & Now.TimeOfDay.Minutes & ".txt"
-        _sRMonitorLogPath = _sRMonitorLogPath & "RMonitorLog_" & Now.Date.Year.ToString & Now.Date.Month.ToString & Now.Date.Day.ToString & Now.TimeOfDay.Hours & Now.TimeOfDay.Minutes & ".txt"
-        _sTelemetryLogPath = _sTelemetryLogPath & "TelemetryLog_" & Now.Date.Year.ToString & Now.Date.Month.ToString & Now.Date.Day.ToString & Now.TimeOfDay.Hours & Now.TimeOfDay.Minutes & ".txt"
-        _sApplicationLogPath = _sApplicationLogPath & "AppLog_" & Now.Date.Year.ToString & Now.Date.Month.ToString & Now.Date.Day.ToString & Now.TimeOfDay.Hours & Now.TimeOfDay.Minutes & ".txt"
+        ' The date and time parts are zero-padded: a month of 3, day 7, hour 9 and minute 5 add
+        ' "03070905" after the year. Now is read again on each line, so the four log names can
+        ' differ if a minute boundary passes.
+        _sVizLogPath = _sVizLogPath & "VizLog_" & Now.ToString("yyyyMMddHHmm") & ".txt"
+        _sRMonitorLogPath = _sRMonitorLogPath & "RMonitorLog_" & Now.ToString("yyyyMMddHHmm") & ".txt"
+        _sTelemetryLogPath = _sTelemetryLogPath & "TelemetryLog_" & Now.ToString("yyyyMMddHHmm") & ".txt"
+        _sApplicationLogPath = _sApplicationLogPath & "AppLog_" & Now.ToString("yyyyMMddHHmm") & ".txt"
         Call frmMain_SetUI()
     End Sub
 

@@ -564,7 +564,7 @@ Partial Public Class frmMain
     Public Function ReadGlobProgramSettings() As Boolean
         Dim sPath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + "\RaceDataViewer\Settings\ProgramSettings.pgm"
         If File.Exists(sPath) Then
-            Dim FS As StreamReader
+            Dim FS As StreamReader = Nothing
             Dim InSettings_CLIParams As New clsSettings
 
             'create the xerializer based on server object
@@ -581,6 +581,7 @@ Partial Public Class frmMain
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                 End If
+                If FS IsNot Nothing Then FS.Close()
             End Try
 
             If InSettings_CLIParams IsNot Nothing Then
@@ -708,12 +709,8 @@ Partial Public Class frmMain
 
     Public Function ReadDrivers(ByVal sPath As String) As Boolean
         If File.Exists(sPath) Then
-            Dim FS As StreamReader
+            Dim FS As StreamReader = Nothing
             Dim mySerialSettings As New clsSaveDrivers
-
-
-            dgvDriverInfo.Rows.Clear()
-            _Drivers = New List(Of clsDriver)
 
             'create the xerializer based on server object
             Dim ser As XmlSerializer = Nothing
@@ -730,7 +727,13 @@ Partial Public Class frmMain
                 If ex.Message IsNot Nothing Then
 
                 End If
+                ' A file that is no driver list leaves the current list as it is.
+                If FS IsNot Nothing Then FS.Close()
+                Return False
             End Try
+
+            dgvDriverInfo.Rows.Clear()
+            _Drivers = New List(Of clsDriver)
 
             If mySerialSettings IsNot Nothing Then
                 _Drivers = mySerialSettings.DriverList
@@ -743,7 +746,7 @@ Partial Public Class frmMain
                             CleanOddCharacters(_Drivers(iIndex).DriverFirstName)
                             CleanOddCharacters(_Drivers(iIndex).DriverLastName)
 
-                            If _Drivers(iIndex).DriverImageName = "" AndAlso _Drivers(iIndex).DriverLastName <> "" And _Drivers(iIndex).DriverLastName <> "" Then
+                            If _Drivers(iIndex).DriverImageName = "" AndAlso _Drivers(iIndex).DriverFirstName <> "" And _Drivers(iIndex).DriverLastName <> "" Then
                                 ReturnHeadshotImageName(_Drivers(iIndex).DriverFirstName, _Drivers(iIndex).DriverLastName, _Drivers(iIndex).DriverImageName)
                             End If
                         End If

@@ -90,15 +90,17 @@ Partial Public Class frmMain
             Dim oDriver As New clsSaveDrivers
             Dim mySerializer As XmlSerializer = Nothing
 
+            Dim reader As StreamReader = Nothing
             Try
                 mySerializer = New XmlSerializer(oDriver.GetType)
-                Dim reader As New StreamReader(sFieldFile)
+                reader = New StreamReader(sFieldFile)
                 oDriver = DirectCast(mySerializer.Deserialize(reader), clsSaveDrivers)
 
                 reader.Close()
                 reader.Dispose()
 
             Catch ex As Exception
+                If reader IsNot Nothing Then reader.Close()
                 ' If reading fails, oDriver still holds the instance created above, so the check
                 ' below passes. The race field is then replaced with that instance's DriverList.
                 If ex.Message IsNot Nothing Then
@@ -157,15 +159,17 @@ Partial Public Class frmMain
             Dim oTrackInfo As New clsTrackInfo
             Dim mySerializer As XmlSerializer = Nothing
 
+            Dim reader As StreamReader = Nothing
             Try
                 mySerializer = New XmlSerializer(oTrackInfo.GetType)
-                Dim reader As New StreamReader(sFieldFile)
+                reader = New StreamReader(sFieldFile)
                 oTrackInfo = DirectCast(mySerializer.Deserialize(reader), clsTrackInfo)
 
                 reader.Close()
                 reader.Dispose()
 
             Catch ex As Exception
+                If reader IsNot Nothing Then reader.Close()
                 ' On failure oTrackInfo still holds the new default instance, which then replaces
                 ' _TrackInfo.
                 If ex.Message IsNot Nothing Then
@@ -186,15 +190,17 @@ Partial Public Class frmMain
             Dim oSaveInfo As New clsSaveDrivers
             Dim mySerializer As XmlSerializer = Nothing
 
+            Dim reader As StreamReader = Nothing
             Try
                 mySerializer = New XmlSerializer(oSaveInfo.GetType)
-                Dim reader As New StreamReader(sFieldFile)
+                reader = New StreamReader(sFieldFile)
                 oSaveInfo = DirectCast(mySerializer.Deserialize(reader), clsSaveDrivers)
 
                 reader.Close()
                 reader.Dispose()
 
             Catch ex As Exception
+                If reader IsNot Nothing Then reader.Close()
                 ' On failure oSaveInfo is still the new instance created above, so its DriverList
                 ' is used as the driver list.
                 If ex.Message IsNot Nothing Then
@@ -215,7 +221,7 @@ Partial Public Class frmMain
                         ' A headshot name is derived only when the file left it blank. A stored
                         ' name is kept as is.
                         If _Drivers(t).DriverImageName = "" Then
-                            If _Drivers(t).DriverLastName <> "" And _Drivers(t).DriverLastName <> "" Then
+                            If _Drivers(t).DriverFirstName <> "" And _Drivers(t).DriverLastName <> "" Then
                                 ReturnHeadshotImageName(_Drivers(t).DriverFirstName, _Drivers(t).DriverLastName, _Drivers(t).DriverImageName)
                             End If
                         End If
@@ -284,6 +290,8 @@ Partial Public Class frmMain
             Dim dtnow As Date = Now
             ' 10 seconds or more without a packet and we will reconnect
             iDiff = dtnow.TimeOfDay.TotalSeconds - _dtLastPacketArrival_RMonitor.TimeOfDay.TotalSeconds
+            ' A packet from before midnight counts on from the day before.
+            If iDiff < 0 Then iDiff += 86400
 
             ' A reconnect happens only for gaps of 10 up to 29999 seconds. Larger differences,
             ' such as the time since midnight when no packet was ever stamped, are ignored.
@@ -363,7 +371,7 @@ Partial Public Class frmMain
                 lblVizRT_Pri_StatusDESC.BackColor = Color.Green
 
 
-            ElseIf strLowerCase = "disconnected" OrElse strLowerCase = "disconnecting" OrElse strLowerCase = "dataReceieved" Then
+            ElseIf strLowerCase = "disconnected" OrElse strLowerCase = "disconnecting" OrElse strLowerCase = "datareceived" Then
                 lblVizRT_Pri_StatusDESC.BackColor = Color.Orange
 
             ElseIf strLowerCase = "error" Then
@@ -393,7 +401,7 @@ Partial Public Class frmMain
                 lblVizRT_BU_StatusDESC.BackColor = Color.Green
 
 
-            ElseIf strLowerCase = "disconnected" OrElse strLowerCase = "disconnecting" OrElse strLowerCase = "dataReceieved" Then
+            ElseIf strLowerCase = "disconnected" OrElse strLowerCase = "disconnecting" OrElse strLowerCase = "datareceived" Then
                 lblVizRT_BU_StatusDESC.BackColor = Color.Orange
 
             ElseIf strLowerCase = "error" Then
@@ -639,7 +647,9 @@ Partial Public Class frmMain
 
             Dim bChanged As Boolean = False
 
-            If tmpField.Count <> _LastSentRaceField.Count Then
+            ' The last-sent field holds the padding added below, so its count is compared with
+            ' the padded count.
+            If Math.Max(tmpField.Count, _Drivers.Count) <> _LastSentRaceField.Count Then
                 bChanged = True
             Else
                 For t As Int32 = 0 To tmpField.Count - 1
@@ -685,7 +695,6 @@ Partial Public Class frmMain
                 Next
             End If
 
-            ' Padding comes after the change check, so it does not affect bChanged in this call.
             ' The padded list is what gets displayed, transmitted and stored as last sent.
             If _Drivers.Count > tmpField.Count Then
                 Dim iMissing As Int32 = _Drivers.Count - tmpField.Count

@@ -22,10 +22,18 @@ Public Class FileTests
         Handler(f2, "OpenDriverListToolStripMenuItem_Click")
         Assert.Equal({"1001/OBrien", "1002/Lee", "1003/Diaz"}, Registrations(f2))
 
+        ' a file that is no driver list leaves the list and the path to save to as they were
+        Dim sOther As String = Path.Combine(DataFolder, "notes.xml")
+        File.WriteAllText(sOther, "not a driver list")
+        OnNextDialog(Sub(oDialog) AnswerFile(oDialog, sOther))
+        Handler(f2, "OpenDriverListToolStripMenuItem_Click")
+        Assert.Equal({"1001/OBrien", "1002/Lee", "1003/Diaz"}, Registrations(f2))
+
         ' File > Save Driver List writes to the list opened last, without asking
         Member(Of List(Of clsDriver))(f2, "_Drivers")(0).DriverNickName = "Annie"
         Handler(f2, "SaveDriverListToolStripMenuItem_Click")
         Assert.Contains("<DriverNickName>Annie</DriverNickName>", File.ReadAllText(sList))
+        Assert.Equal("not a driver list", File.ReadAllText(sOther))
         f.Dispose()
         f2.Dispose()
     End Sub

@@ -146,7 +146,7 @@ Public Class clsIndyCar
 
 
             ' The copied bytes include the ETX, which is cut off so the last field ends clean.
-            sMSGArray = sString.TrimEnd(ChrW(ETX)).Split(CType("?", Char()))
+            sMSGArray = sString.TrimEnd(ChrW(ETX)).Split("?"c)
             If Not sMSGArray Is Nothing Then
                 Dim sCommand As String = ""
                 If sMSGArray.Length > 0 Then
@@ -242,7 +242,6 @@ Public Class clsIndyCar
             ' full name. Nation and class are always raised empty.
             sVehicleNum = sMSG(0)
             ConvertHexStringToIntNumberString(sMSG(1), sRegNum)
-            Dim name As String = sMSG(2)
 
             ConvertFullNameToFirstLast(sMSG(2), sFirstName, sLastName)
 
@@ -285,12 +284,12 @@ Public Class clsIndyCar
                     sFlag = "Cold"
             End Select
 
-            Dim date1 As String = ""
-            Dim not1 As String = ""
+            Dim sDate As String = ""
+            Dim sFull As String = ""
             ' Field 1 holds seconds since 1970-01-01 as hex, and no time-zone conversion is
             ' applied. A value past DateTime's range throws in AddSeconds, and the heartbeat is
             ' then skipped.
-            ConvertHexStringToDateTimeString(sMSG(1), sTimeOfDay, date1, not1)
+            ConvertHexStringToDateTimeString(sMSG(1), sTimeOfDay, sDate, sFull)
             ' Times are hex milliseconds. "hh" drops whole days, so 5265C00 (86,400,000 ms) shows
             ' as "00:00:00".
             ConvertHexStringToHrsMinSec(sMSG(2), sTimeRace)
@@ -465,7 +464,7 @@ Public Class clsIndyCar
     Private Function ConvertFullNameToFirstLast(ByVal sFullText As String, ByRef sFirstName As String, ByRef sLastName As String)
         If Not sFullText.Trim = "" Then
             If sFullText.Contains(" ") Then
-                Dim splitted() As String = sFullText.Split(CType(" ", Char()))
+                Dim splitted() As String = sFullText.Split(" "c)
                 If Not splitted Is Nothing Then
                     If splitted.Length > 1 Then
                         sFirstName = splitted(0)

@@ -91,20 +91,20 @@ Public Class clsIndyTelemeteryParser
     ''' </summary>
     Private Sub ValidatePacket(ByVal b As Byte())
 
-        ' Returns -1 when no ETX is present. b2 is then empty and the length check rejects it.
+        ' Returns -1 when no ETX is present. bPacket is then empty and the length check rejects it.
         Dim iLen As Integer = Array.FindLastIndex(b, AddressOf ETXFound)
-        Dim b2(iLen) As Byte
+        Dim bPacket(iLen) As Byte
 
         If iLen > 1 Then
             For i = 0 To iLen
-                b2(i) = b(i)
+                bPacket(i) = b(i)
             Next
-            If b2 IsNot Nothing Then
+            If bPacket IsNot Nothing Then
 
-                If b2.Length > 2 Then
-                    If b2(0) = STX And b2(1) = &H50 Then
+                If bPacket.Length > 2 Then
+                    If bPacket(0) = STX And bPacket(1) = &H50 Then
 
-                        ParsePacket(b2)
+                        ParsePacket(bPacket)
 
                     End If
                 End If
@@ -229,11 +229,11 @@ Public Class clsIndyTelemeteryParser
 
         ' -255.5 is a sentinel. A parsed value equal to it is returned unchanged instead of
         ' clamped.
-        Dim dv As Decimal = New Decimal(2555, 0, 0, True, 1)
+        Dim dv As Decimal = -255.5D
         Try
             dv = CDec(sSRC)
         Catch ex As Exception
-            dv = New Decimal(2555, 0, 0, True, 1)
+            dv = -255.5D
             Return sSRC
 
         End Try

@@ -3,8 +3,6 @@ Imports System.Management
 Imports Newtonsoft.Json
 Imports Newtonsoft.Json.Linq
 
-Imports SendToSMM
-
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
@@ -21,7 +19,7 @@ Partial Public Class frmMain
         ' field of this driver and of all following drivers is skipped. Those entries are still
         ' added with whatever was read before the exception.
         Dim blnErrorEncountered As Boolean = False          'when processing JSON
-        Dim ojbJToken As JToken
+        Dim objJToken As JToken
         Dim oArr As JArray
 
         Dim intSize_PointsLeaders As Integer
@@ -63,76 +61,76 @@ Partial Public Class frmMain
                     Try
                         ' SelectToken returns Nothing when the key is absent, so the property is
                         ' left unchanged rather than an error being raised.
-                        ojbJToken = oArr.Item(i).SelectToken("$.points_position")
+                        objJToken = oArr.Item(i).SelectToken("$.points_position")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_PointsPosition = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_PointsPosition = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.is_in_chase")
+                        objJToken = oArr.Item(i).SelectToken("$.is_in_chase")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_IsInChase = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_IsInChase = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.is_points_eligible")
+                        objJToken = oArr.Item(i).SelectToken("$.is_points_eligible")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_IsPointsEligible = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_IsPointsEligible = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.is_rookie")
+                        objJToken = oArr.Item(i).SelectToken("$.is_rookie")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_IsRookie = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_IsRookie = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.car_number")
+                        objJToken = oArr.Item(i).SelectToken("$.car_number")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_CarNumber = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_CarNumber = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.driver_id")
+                        objJToken = oArr.Item(i).SelectToken("$.driver_id")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Driver_ID = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Driver_ID = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.first_name")
+                        objJToken = oArr.Item(i).SelectToken("$.first_name")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Driver_FirstName = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Driver_FirstName = objJToken.ToString
                         CleanOddCharacters(tmpPointsLeader.PTS_Driver_FirstName)
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.last_name")
+                        objJToken = oArr.Item(i).SelectToken("$.last_name")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Driver_LastName = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Driver_LastName = objJToken.ToString
                         CleanOddCharacters(tmpPointsLeader.PTS_Driver_LastName)
                     End If
 
@@ -140,12 +138,12 @@ Partial Public Class frmMain
                     ' carried over.
                     strSuffix = ""
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.driver_suffix")
+                        objJToken = oArr.Item(i).SelectToken("$.driver_suffix")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        strSuffix = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        strSuffix = objJToken.ToString
                         CleanOddCharacters(strSuffix)
                     End If
                     ' The suffix is joined to the last name before the headshot lookup, so the
@@ -163,138 +161,138 @@ Partial Public Class frmMain
                     If strHeadshotFileName <> "" Then tmpPointsLeader.PTS_DriverNameForGraphics = strHeadshotFileName
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.points")
+                        objJToken = oArr.Item(i).SelectToken("$.points")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Points = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Points = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.bonus_points")
+                        objJToken = oArr.Item(i).SelectToken("$.bonus_points")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Bonus_Points = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Bonus_Points = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.delta_next")
+                        objJToken = oArr.Item(i).SelectToken("$.delta_next")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Delta_Next = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Delta_Next = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.delta_leader")
+                        objJToken = oArr.Item(i).SelectToken("$.delta_leader")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Delta_Leader = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Delta_Leader = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.poles")
+                        objJToken = oArr.Item(i).SelectToken("$.poles")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Poles = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Poles = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.wins")
+                        objJToken = oArr.Item(i).SelectToken("$.wins")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Wins = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Wins = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_1_winner")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_1_winner")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_1_Winner = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_1_Winner = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_2_winner")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_2_winner")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_2_Winner = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_2_Winner = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_3_winner")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_3_winner")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_3_Winner = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_3_Winner = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_1_points")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_1_points")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_1_Points = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_1_Points = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_2_points")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_2_points")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_2_Points = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_2_Points = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.stage_3_points")
+                        objJToken = oArr.Item(i).SelectToken("$.stage_3_points")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Stage_3_Points = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Stage_3_Points = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.points_earned_this_race")
+                        objJToken = oArr.Item(i).SelectToken("$.points_earned_this_race")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_PointsEarnedThisRace = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_PointsEarnedThisRace = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.top_5")
+                        objJToken = oArr.Item(i).SelectToken("$.top_5")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Top5s = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Top5s = objJToken.ToString
                     End If
 
                     Try
-                        ojbJToken = oArr.Item(i).SelectToken("$.top_10")
+                        objJToken = oArr.Item(i).SelectToken("$.top_10")
                     Catch ex As Exception
                         blnErrorEncountered = True
                     End Try
-                    If (blnErrorEncountered = False) And (ojbJToken IsNot Nothing) Then
-                        tmpPointsLeader.PTS_Top10s = ojbJToken.ToString
+                    If (blnErrorEncountered = False) And (objJToken IsNot Nothing) Then
+                        tmpPointsLeader.PTS_Top10s = objJToken.ToString
                     End If
 
                     lstPntLdrs.Add(tmpPointsLeader)

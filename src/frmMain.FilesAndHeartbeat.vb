@@ -11,22 +11,22 @@ Partial Public Class frmMain
 #Region "SAVE_LOAD_FROM_HD"
 
     Private Sub SaveDriverListAs()
-        Dim oSaveFileDIalog As New SaveFileDialog()
-        oSaveFileDIalog.InitialDirectory = _sDriverListFolder
-        oSaveFileDIalog.Filter = "XML Files (*.xml)|*.xml"
-        oSaveFileDIalog.AddExtension = True
-        oSaveFileDIalog.ShowDialog(Me)
+        Dim oSaveFileDialog As New SaveFileDialog()
+        oSaveFileDialog.InitialDirectory = _sDriverListFolder
+        oSaveFileDialog.Filter = "XML Files (*.xml)|*.xml"
+        oSaveFileDialog.AddExtension = True
+        oSaveFileDialog.ShowDialog(Me)
 
         ' A cancelled dialog leaves FileName empty, so nothing is saved and the remembered path
         ' stays unchanged.
-        If oSaveFileDIalog.FileName <> "" Then
-            SaveDrivers(oSaveFileDIalog.FileName)
+        If oSaveFileDialog.FileName <> "" Then
+            SaveDrivers(oSaveFileDialog.FileName)
             '------------------------------------------------
-            _LastUsedDriverListFullPath = oSaveFileDIalog.FileName
+            _LastUsedDriverListFullPath = oSaveFileDialog.FileName
         End If
 
-        oSaveFileDIalog.Dispose()
-        oSaveFileDIalog = Nothing
+        oSaveFileDialog.Dispose()
+        oSaveFileDialog = Nothing
 
     End Sub
 
@@ -277,7 +277,7 @@ Partial Public Class frmMain
         lstAvailableFilters.SelectedIndex = -1
     End Sub
 
-    Private Sub tmrTCPClientCheck_Tick(sender As Object, e As EventArgs) Handles tmrRMonitorClientCheck.Tick
+    Private Sub tmrRMonitorClientCheck_Tick(sender As Object, e As EventArgs) Handles tmrRMonitorClientCheck.Tick
         Dim iDiff As Int32
 
         ' The timer is stopped while a connect may block, so no further tick runs until the check
@@ -496,9 +496,8 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub Heartbeat_TrackInfo()
-        Dim oTrackInfo As New clsTrackInfo
         ' The comparison and transmission work on the clone, not on _TrackInfo itself.
-        oTrackInfo = DirectCast(_TrackInfo.Clone, clsTrackInfo)
+        Dim oTrackInfo As clsTrackInfo = DirectCast(_TrackInfo.Clone, clsTrackInfo)
 
         Dim oTypeNew As Type = oTrackInfo.GetType
         Dim oTypeLast As Type = _LastSentTrackInfo.GetType
@@ -755,7 +754,6 @@ Partial Public Class frmMain
             Next
 
             If bFound Then
-                oDriver = New clsDriver
                 oDriver = DirectCast(tmpField(t).Clone, clsDriver)
 
                 ' It is sent on every even counter value, whether or not it changed. The stored

@@ -1,4 +1,4 @@
-Imports System.Management, SendToSMM.Utilities
+Imports System.Management
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -20,12 +20,11 @@ Partial Public Class frmMain
         If tmpField.Count <= 0 Then Exit Sub
 
         Dim i As Integer = 0
-        Dim ib As Integer = 0
 
         Dim s As String = ""
         Dim bDoClear As Boolean
 
-        For i = ib To tmpField.Count - 1
+        For i = 0 To tmpField.Count - 1
             ' Only indexes 0 to 998 are sent, so the highest slot is FilteredPos999. Drivers past
             ' that are dropped and the rest of the pass ends.
             If i >= 999 Then Exit Sub
@@ -381,11 +380,10 @@ Partial Public Class frmMain
         If dvrs.Count = dgvDriverInfo.Rows.Count Then
             'update existing
             Dim i As Integer = 0
-            Dim ib As Integer = 0
             Dim bError As Boolean = False
             Dim row As DataGridViewRow
 
-            For i = ib To dvrs.Count - 1
+            For i = 0 To dvrs.Count - 1
                 bError = False
 
                 'get row

@@ -658,24 +658,24 @@ Partial Public Class frmMain
             If IsNumeric(sLeaderLap) And IsNumeric(sCompareToLeaderLap) Then
 
                 ' lets operate
-                Dim _lader As Integer = -1
+                Dim _leader As Integer = -1
                 Dim _comp As Integer = -1
                 Dim bError As Boolean = False
                 Try
-                    _lader = CType(sLeaderLap, Integer)
+                    _leader = CType(sLeaderLap, Integer)
                     _comp = CType(sCompareToLeaderLap, Integer)
                 Catch ex As Exception
                     bError = True
-                    _lader = -1
+                    _leader = -1
                     _comp = -1
                 End Try
 
                 ' Both lap counts must be positive and the leader's must be at least the car's.
                 ' Otherwise sTBL is left as passed.
-                If bError = False AndAlso _lader > 0 And _comp > 0 AndAlso _lader >= _comp Then
+                If bError = False AndAlso _leader > 0 And _comp > 0 AndAlso _leader >= _comp Then
 
                     Dim i_lapDiff As Integer = -1
-                    i_lapDiff = _lader - _comp
+                    i_lapDiff = _leader - _comp
 
                     If i_lapDiff = 0 Then
 

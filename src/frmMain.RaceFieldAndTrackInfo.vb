@@ -188,7 +188,7 @@ Partial Public Class frmMain
                         Dim iLastVal As Integer = 0
                         ' True here means every position so far rose by exactly 1, starting from 1
                         ' because iLastVal starts at 0; 1,2,4 fails at 4.
-                        Dim bSomethingBad As Boolean = True
+                        Dim bInOrder As Boolean = True
                         For Each DR As clsDriver In RF.ToList
                             If DR.iCurrentPracticePosition > iLastVal Then
                                 ' A position of exactly 1000 ends the check, so entries beyond the
@@ -199,12 +199,12 @@ Partial Public Class frmMain
                                     If (DR.iCurrentPracticePosition - iLastVal) = 1 Then
 
                                     Else
-                                        bSomethingBad = False
+                                        bInOrder = False
                                         Exit For
                                     End If
                                 End If
                             Else
-                                bSomethingBad = False
+                                bInOrder = False
                                 Exit For
                             End If
                             iLastVal = DR.iCurrentPracticePosition
@@ -213,13 +213,13 @@ Partial Public Class frmMain
                         ' result, so every later call uses the branch below; a list that is too
                         ' short leaves it set.
                         bNewRace = False
-                        Return bSomethingBad
+                        Return bInOrder
                     Else
                         Return False
                     End If
                 Else
                     Dim iLastVal As Integer = 0
-                    Dim bSomethingBad As Boolean = True
+                    Dim bInOrder As Boolean = True
                     ' This branch walks _RaceField, not RF; RF only decides whether the check runs
                     ' at all.
                     For Each DR As clsDriver In _RaceField.ToList
@@ -228,19 +228,19 @@ Partial Public Class frmMain
                             If DR.iCurrentPracticePosition = 1000 Then Exit For
                             Dim iTmp = DR.iCurrentPracticePosition - iLastVal
                             If iTmp > 1 Then
-                                bSomethingBad = False
+                                bInOrder = False
                                 Exit For
                             ElseIf iTmp = 0 Then ' and thus this fails the compare
-                                bSomethingBad = False
+                                bInOrder = False
                                 Exit For
                             End If
                         Else
-                            bSomethingBad = False
+                            bInOrder = False
                             Exit For
                         End If
                         iLastVal = DR.iCurrentPracticePosition
                     Next
-                    Return bSomethingBad
+                    Return bInOrder
                 End If
             Else
                 Return False

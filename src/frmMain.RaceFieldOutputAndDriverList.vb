@@ -22,12 +22,10 @@ Partial Public Class frmMain
             Exit Sub
         End If
 
-        Dim iCtr As New Int32
-        Dim iDriver As New Int32
-        iDriver = 0
+        Dim iCtr As Int32
 
         'Track if all drivers have been parsed
-        For iCtr = iDriver To tmpField.Count - 1
+        For iCtr = 0 To tmpField.Count - 1
 
             'Exit out of procedure if driver count is at its max
             If iCtr >= 999 Then

@@ -299,8 +299,7 @@ Partial Public Class frmMain
                     ' The last-sent list is refilled only after transmitting. It holds the same
                     ' objects that were sent, blanks included.
                     _LastSentFilteredRaceField.Clear()
-                    Dim d = New clsDriver
-                    For Each d In _FilteredRaceField
+                    For Each d As clsDriver In _FilteredRaceField
                         _LastSentFilteredRaceField.Add(d)
                     Next
                 End If

@@ -565,17 +565,17 @@ Partial Public Class frmMain
         Dim sPath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + "\RaceDataViewer\Settings\ProgramSettings.pgm"
         If File.Exists(sPath) Then
             Dim FS As StreamReader = Nothing
-            Dim InSettings_CLIParams As New clsSettings
+            Dim oInSettings As New clsSettings
 
             'create the xerializer based on server object
             Dim ser As XmlSerializer = Nothing
             Try
-                ser = New XmlSerializer(InSettings_CLIParams.GetType)
+                ser = New XmlSerializer(oInSettings.GetType)
                 'create the reader
                 FS = New StreamReader(sPath)
 
                 'import the xml into a new server object
-                InSettings_CLIParams = DirectCast(ser.Deserialize(FS), clsSettings)
+                oInSettings = DirectCast(ser.Deserialize(FS), clsSettings)
                 FS.Close()
                 FS.Dispose()
             Catch ex As Exception
@@ -584,8 +584,8 @@ Partial Public Class frmMain
                 If FS IsNot Nothing Then FS.Close()
             End Try
 
-            If InSettings_CLIParams IsNot Nothing Then
-                _Settings = DirectCast(InSettings_CLIParams.Clone, clsSettings)
+            If oInSettings IsNot Nothing Then
+                _Settings = DirectCast(oInSettings.Clone, clsSettings)
 
             End If
 
@@ -670,8 +670,8 @@ Partial Public Class frmMain
     Public Sub SaveDrivers(Optional ByVal sFileFullPath As String = "")
         If _Drivers.Count <= 0 Then Exit Sub
 
-        Dim mySerialSettings As New clsSaveDrivers
-        mySerialSettings.DriverList = _Drivers
+        Dim mySavedDrivers As New clsSaveDrivers
+        mySavedDrivers.DriverList = _Drivers
 
         If Not Directory.Exists(_sDriverListFolder) Then Directory.CreateDirectory(_sDriverListFolder)
 
@@ -683,7 +683,7 @@ Partial Public Class frmMain
         Dim ser As XmlSerializer = Nothing
         Dim bError As Boolean = False
         Try
-            ser = New XmlSerializer(mySerialSettings.GetType)
+            ser = New XmlSerializer(mySavedDrivers.GetType)
         Catch ex As Exception
             bError = True
         End Try
@@ -696,7 +696,7 @@ Partial Public Class frmMain
                 Using xmlTextWriter As New XmlTextWriter(FS, Encoding.UTF8)
                     xmlTextWriter.Formatting = Formatting.Indented
                     'serialize my data
-                    ser.Serialize(xmlTextWriter, mySerialSettings)
+                    ser.Serialize(xmlTextWriter, mySavedDrivers)
 
                     'flush the file
                     xmlTextWriter.Flush()
@@ -710,17 +710,17 @@ Partial Public Class frmMain
     Public Function ReadDrivers(ByVal sPath As String) As Boolean
         If File.Exists(sPath) Then
             Dim FS As StreamReader = Nothing
-            Dim mySerialSettings As New clsSaveDrivers
+            Dim mySavedDrivers As New clsSaveDrivers
 
             'create the xerializer based on server object
             Dim ser As XmlSerializer = Nothing
             Try
-                ser = New XmlSerializer(mySerialSettings.GetType)
+                ser = New XmlSerializer(mySavedDrivers.GetType)
                 'create the reader
                 FS = New StreamReader(sPath)
 
                 'import the xml into a new server object
-                mySerialSettings = DirectCast(ser.Deserialize(FS), clsSaveDrivers)
+                mySavedDrivers = DirectCast(ser.Deserialize(FS), clsSaveDrivers)
                 FS.Close()
                 FS.Dispose()
             Catch ex As Exception
@@ -735,8 +735,8 @@ Partial Public Class frmMain
             dgvDriverInfo.Rows.Clear()
             _Drivers = New List(Of clsDriver)
 
-            If mySerialSettings IsNot Nothing Then
-                _Drivers = mySerialSettings.DriverList
+            If mySavedDrivers IsNot Nothing Then
+                _Drivers = mySavedDrivers.DriverList
 
                 If Not _Drivers Is Nothing Then
                     For iIndex As Integer = 0 To _Drivers.Count - 1

@@ -11,7 +11,7 @@ Public Class RMonitorTests
         f._Settings.RMonitorIPPort = PortOf(oListener).ToString
         LoadBehindLicence(f)
 
-        Handler(f, "tmrTCPClientCheck_Tick")
+        Handler(f, "tmrRMonitorClientCheck_Tick")
         Using oPeer As TcpClient = oListener.AcceptTcpClient()
             Dim bRecords As Byte() = Text.Encoding.ASCII.GetBytes("$A,""1001"",""7"",1,""Ann"",""Lee"",""USA"",1" & vbCrLf & "$F,10,""00:09:30"",""14:00:30"",""00:05:00"",""Green """ & vbCrLf)
             oPeer.GetStream.Write(bRecords, 0, bRecords.Length)
@@ -32,7 +32,7 @@ Public Class RMonitorTests
         f._Settings.RMonitorIPAddress = "127.0.0.1"
         f._Settings.RMonitorIPPort = FreePort.ToString
 
-        Handler(f, "tmrTCPClientCheck_Tick")
+        Handler(f, "tmrRMonitorClientCheck_Tick")
 
         Assert.False(Member(Of clsTCPClient.SocketsClient)(f, "tcpRMonitor").Connected)
         Assert.True(WaitUntil(Function() Label(f, "lblRMonitorStatusDESC").BackColor = Color.Red))

@@ -47,7 +47,7 @@ Public Class WindowTests
         f._Settings.RMonitorIPAddress = "127.0.0.1"
         f._Settings.RMonitorIPPort = PortOf(oFeed).ToString
         LoadBehindLicence(f)
-        Handler(f, "tmrTCPClientCheck_Tick")
+        Handler(f, "tmrRMonitorClientCheck_Tick")
 
         Using oVizPeer As TcpClient = oViz.AcceptTcpClient(), oFeedPeer As TcpClient = oFeed.AcceptTcpClient()
             CallPrivate(f, "frmMain_FormClosing", f, New FormClosingEventArgs(CloseReason.UserClosing, False))

@@ -29,10 +29,10 @@ Partial Public Class frmMain
 
             ' One packet per tick, oldest first, so packets reach the parser whole and in arrival
             ' order.
-            Dim ab() As Byte = Me.lRMonitorPackets.Item(0)
+            Dim bPacket() As Byte = Me.lRMonitorPackets.Item(0)
             Me.lRMonitorPackets.RemoveAt(0)
 
-            For Each b As Byte In ab
+            For Each b As Byte In bPacket
                 Me.RMP.PassByte(b)
             Next
 
